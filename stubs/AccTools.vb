@@ -35,13 +35,13 @@ Namespace Global.AccWin.AccTools
 
         Public Property GeorgianValue As Date
             Get
-                Dim parts = Text.Split("/"c)
-                Return DateCalendar.ToDateTime(DateCalendar.ToFourDigitYear(CInt(parts(0))), CInt(parts(1)), CInt(parts(2)), 0, 0, 0, 0)
+                Dim parts = Text.Split("/"c), shown = DateCalendar
+                Return shown.ToDateTime(shown.ToFourDigitYear(CInt(parts(0))), CInt(parts(1)), CInt(parts(2)), 0, 0, 0, 0)
             End Get
             Set(value As Date)
-                Dim year = DateCalendar.GetYear(value).ToString("0000")
+                Dim shown = DateCalendar, year = shown.GetYear(value).ToString("0000")
                 If MyBase.Mask <> "" Then year = year.Substring(4 - MyBase.Mask.IndexOf("/"c))
-                Text = year & "/" & DateCalendar.GetMonth(value).ToString("00") & "/" & DateCalendar.GetDayOfMonth(value).ToString("00")
+                Text = year & "/" & shown.GetMonth(value).ToString("00") & "/" & shown.GetDayOfMonth(value).ToString("00")
             End Set
         End Property
 
