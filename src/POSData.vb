@@ -30,11 +30,16 @@ Public Class POSData
         Return CInt(Execute("SELECT COUNT(*) FROM docarticle WHERE docnumber = @p0", docNumber))
     End Function
 
-    ' Fills ds.POSCash with every cash row, or with those that the SQL condition "where" selects.
-    Public Sub FillCash(ds As dsPOS, where As String)
+    ' Refills ds.POSCash with every cash row, or with those that the SQL condition "where" selects;
+    ' the condition reads the values as @p0, @p1 and so on.
+    Public Sub FillCash(ds As dsPOS, where As String, ParamArray values() As Object)
         Dim sql = "SELECT id, cashdate, amount, description FROM poscash"
         If where <> "" Then sql &= " WHERE " & where
         Using adapter As New NpgsqlDataAdapter(sql, ConnectionString)
+            For i = 0 To values.Length - 1
+                adapter.SelectCommand.Parameters.AddWithValue("p" & i, values(i))
+            Next
+            ds.POSCash.Clear()
             adapter.Fill(ds.POSCash)
         End Using
     End Sub

@@ -10,26 +10,27 @@ Public Class POSDocPanel
 
     Public Sub New()
         InitializeComponent()
-        ' The voucher number and date settings are loaded only when the designer mask differs from
-        ' the company mask.
+        ' Setting 0 first makes the next assignment a real change even when the last number is
+        ' 1, so the item-count label is refreshed.
+        NumDocNumber.Value = 0
+        NumDocNumber.Value = objPOS.GetDocLastNumber()
+        txtDateTo.IsShamsi = SharedData.AppConfig.Company.TarikhShamsi
+        txtDateFrom.IsShamsi = SharedData.AppConfig.Company.TarikhShamsi
+        ' The date masks are set only when the designer mask differs from the company mask.
         If txtDateTo.Mask <> SharedData.AppConfig.Company.TarikhMask Then
-            ' Setting 0 first makes the next assignment a real change even when the last number is
-            ' 1, so the item-count label is refreshed.
-            NumDocNumber.Value = 0
-            NumDocNumber.Value = objPOS.GetDocLastNumber()
-            txtDateTo.IsShamsi = SharedData.AppConfig.Company.TarikhShamsi
             txtDateTo.Mask = SharedData.AppConfig.Company.TarikhMask
-            txtDateFrom.IsShamsi = SharedData.AppConfig.Company.TarikhShamsi
             txtDateFrom.Mask = SharedData.AppConfig.Company.TarikhMask
         End If
     End Sub
     Private Sub btnShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
         Dim MyWhere As String = ""
-        objPOS.FillCash(dsoPOS, MyWhere)
+        If rbByDate.Checked Then MyWhere = "cashdate BETWEEN @p0 AND @p1 AND id NOT IN (SELECT poscashid FROM docarticle)"
+        objPOS.FillCash(dsoPOS, MyWhere, txtDateFrom.GeorgianValue, txtDateTo.GeorgianValue)
         ' Every filled cash row goes into the same voucher number.
         For Each itm As dsPOS.POSCashRow In dsoPOS.POSCash
             objPOS.CreateArticle(dsoPOS, NumDocNumber.Value, itm)
         Next
+        lblDocNum.Text = CStr(objPOS.GetDocItemCount(NumDocNumber.Value))
     End Sub
 
     Private Sub rbByDate_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbByDate.CheckedChanged

@@ -45,6 +45,13 @@ Public Class POSDocPanelTests
             Assert.Equal("0000/00/00", dialog.txtDateFrom.Mask)
             Assert.Equal("0000/00/00", dialog.txtDateTo.Mask)
         End Using
+        SharedData.AppConfig.Company.TarikhMask = "00/00/00"
+        SharedData.AppConfig.Company.TarikhShamsi = False
+        Using dialog As New POSDocPanel
+            Assert.Equal(5D, dialog.NumDocNumber.Value)
+            Assert.False(dialog.txtDateFrom.IsShamsi)
+            Assert.False(dialog.txtDateTo.IsShamsi)
+        End Using
     End Sub
 
     <Fact>
@@ -58,15 +65,26 @@ Public Class POSDocPanelTests
         End Using
     End Sub
 
+    ' Cash rows 1..3 fall on 2026-12-02..04; row 1 already has an article in voucher 5.
     <Fact>
     Public Sub StartAddsOneArticlePerCashRowToTheChosenVoucher()
         Store(3, 5)
         Using dialog As New POSDocPanel
             dialog.Show()
+            dialog.txtDateFrom.GeorgianValue = New Date(2026, 12, 2)
+            dialog.txtDateTo.GeorgianValue = New Date(2026, 12, 3)
             dialog.NumDocNumber.Value = 2
             dialog.btnStart.PerformClick()
+            dialog.rbByAll.PerformClick()
+            dialog.NumDocNumber.Value = 3
+            dialog.btnStart.PerformClick()
+            dialog.rbByDate.PerformClick()
+            dialog.NumDocNumber.Value = 4
+            dialog.btnStart.PerformClick()
         End Using
-        Assert.Equal(3, Data.GetDocItemCount(2))
+        Assert.Equal(1, Data.GetDocItemCount(2))
+        Assert.Equal(3, Data.GetDocItemCount(3))
+        Assert.Equal(0, Data.GetDocItemCount(4))
         Assert.Equal(1, Data.GetDocItemCount(5))
     End Sub
 
