@@ -22,7 +22,7 @@ Public Class POSDocPanel
             txtDateFrom.Mask = SharedData.AppConfig.Company.TarikhMask
         End If
     End Sub
-    Private Sub btnShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
+    Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
         Dim MyWhere As String = ""
         If rbByDate.Checked Then MyWhere = "cashdate BETWEEN @p0 AND @p1 AND id NOT IN (SELECT poscashid FROM docarticle)"
         objPOS.FillCash(dsoPOS, MyWhere, txtDateFrom.GeorgianValue, txtDateTo.GeorgianValue)
